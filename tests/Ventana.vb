@@ -30,3 +30,13 @@ Module Ventana
         Return mensajes
     End Function
 End Module
+
+Module Sesion
+    ' Fills the window as a user does and presses Aceptar; returns the messages shown.
+    Function Aceptar(ByVal f As Form, ByVal servidor As String, ByVal tipo As String, ByVal clave As String) As List(Of String)
+        Control(Of TextBox)(f, "txtserver").Text = servidor
+        Control(Of ComboBox)(f, "cmbBase").SelectedItem = tipo
+        Control(Of TextBox)(f, "txtpasswd").Text = clave
+        Return Presionar(f, "cmdAceptar")
+    End Function
+End Module
