@@ -29,7 +29,7 @@ Module Servidor
             Dim hilo As New Threading.Thread(Sub()
                                                  Try
                                                      If hana Then
-                                                         Throw New NotImplementedException
+                                                         Call New SesionHana(cliente.GetStream).Atender()
                                                      Else
                                                          Call New SesionSql(cliente.GetStream).Atender()
                                                      End If
@@ -80,4 +80,18 @@ Class Falla
         MyBase.New(mensaje)
         Me.Numero = numero
     End Sub
+End Class
+
+' A client's connection: its statements are told apart by the patterns that they match.
+Class Sesion
+    Dim m As Match
+
+    Function Es(ByVal s As String, ByVal patron As String) As Boolean
+        m = Regex.Match(s, "^" & patron & "$", RegexOptions.IgnoreCase)
+        Return m.Success
+    End Function
+
+    Function G(ByVal i As Integer) As String
+        Return m.Groups(i).Value
+    End Function
 End Class

@@ -2,11 +2,11 @@
 ' prelogin answers that encryption is not supported). It answers only the statements that
 ' frmSession sends, on the logins, databases, users and roles of its state.
 Class SesionSql
+    Inherits Sesion
     Dim red As IO.Stream
     Dim base As String
     Dim salida As New IO.MemoryStream
     Dim w As New IO.BinaryWriter(salida, Text.Encoding.Unicode)
-    Dim m As Match
 
     Sub New(ByVal red As IO.Stream)
         Me.red = red
@@ -85,15 +85,6 @@ Class SesionSql
             Throw New Falla(102, "Incorrect syntax near '" & s & "'.")
         End If
         Return -1
-    End Function
-
-    Function Es(ByVal s As String, ByVal patron As String) As Boolean
-        m = Regex.Match(s, "^" & patron & "$", RegexOptions.IgnoreCase)
-        Return m.Success
-    End Function
-
-    Function G(ByVal i As Integer) As String
-        Return m.Groups(i).Value
     End Function
 
     Sub Sumar(ByVal fila As DataRow, ByVal rol As String)

@@ -3,7 +3,7 @@
 Class Estado
     Implements IDisposable
     Public Archivo As String = IO.Path.GetTempFileName()
-    Public Puerto As Integer
+    Public Servidor As String = "127.0.0.1"
     Dim proceso As Process
     Shared siguiente As Integer = 14330
 
@@ -12,8 +12,9 @@ Class Estado
         Dim texto = IO.File.ReadAllText(IO.Path.Combine(dir, motor & ".xml"))
         If buscar <> "" Then texto = texto.Replace(buscar, reemplazo)
         IO.File.WriteAllText(Archivo, texto)
-        Puerto = If(motor = "hana", 30015, Threading.Interlocked.Increment(siguiente))
-        proceso = Process.Start(New ProcessStartInfo("mono", String.Join(" ", IO.Path.Combine(dir, "stubs.exe"), motor, Archivo, Puerto)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim puerto = If(motor = "hana", 30015, Threading.Interlocked.Increment(siguiente))
+        If motor <> "hana" Then Servidor &= "," & puerto
+        proceso = Process.Start(New ProcessStartInfo("mono", String.Join(" ", IO.Path.Combine(dir, "stubs.exe"), motor, Archivo, puerto)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         proceso.StandardOutput.ReadLine()
     End Sub
 

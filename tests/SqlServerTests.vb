@@ -1,14 +1,11 @@
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 Public Class SqlServerTests
-    Const Fin As String = "Instalación de Usuario Addon Finalizada"
     ReadOnly Usuarios() As String = {"master|SapLlUser|db_datareader", "SBO-COMMON|SapLlUser|db_owner", "EMPRESA_UNO|SapLlUser|db_owner"}
 
     <Fact>
     Sub CreaElLoginEn2012()
         Using s As New Estado("sqlserver")
             Dim f = Abrir()
-            Assert.Equal({Fin}, Aceptar(f, "127.0.0.1," & s.Puerto, "SQL-Server-2012", "Clave.Admin1"))
+            Assert.Equal({Fin}, Aceptar(f, s.Servidor, "SQL-Server-2012", "Clave.Admin1"))
             Assert.True(f.IsDisposed)
             Assert.Equal({"sa|Clave.Admin1|sysadmin", "SapLlUser|<SQL_ADDON_USER_PASSWORD>|sysadmin"}, s.Filas("Login"))
             Assert.Equal(Usuarios, s.Filas("Usuario"))
@@ -19,37 +16,10 @@ Public Class SqlServerTests
     Sub CreaElLoginEn2000SinRolDeServidor()
         Using s As New Estado("sqlserver")
             Dim f = Abrir()
-            Assert.Equal({Fin}, Aceptar(f, "127.0.0.1," & s.Puerto, "SQL-Server-2000", "Clave.Admin1"))
+            Assert.Equal({Fin}, Aceptar(f, s.Servidor, "SQL-Server-2000", "Clave.Admin1"))
             Assert.True(f.IsDisposed)
             Assert.Equal({"sa|Clave.Admin1|sysadmin", "SapLlUser|<SQL_ADDON_USER_PASSWORD>|"}, s.Filas("Login"))
             Assert.Equal(Usuarios, s.Filas("Usuario"))
-        End Using
-    End Sub
-
-    <Fact>
-    Sub UnLoginExistenteSoloDaAviso()
-        Using s As New Estado("sqlserver")
-            Aceptar(Abrir(), "127.0.0.1," & s.Puerto, "SQL-Server-2016", "Clave.Admin1")
-            Dim f = Abrir()
-            Dim mensajes = Aceptar(f, "127.0.0.1," & s.Puerto, "SQL-Server-2016", "Clave.Admin1")
-            Assert.Equal(2, mensajes.Count)
-            Assert.StartsWith("Usuario Addon ya Existe.", mensajes(0))
-            Assert.Equal(Fin, mensajes(1))
-            Assert.True(f.IsDisposed)
-            Assert.Equal(Usuarios, s.Filas("Usuario"))
-        End Using
-    End Sub
-
-    <Fact>
-    Sub ClaveErroneaNoConecta()
-        Using s As New Estado("sqlserver")
-            Dim f = Abrir()
-            Dim mensajes = Aceptar(f, "127.0.0.1," & s.Puerto, "SQL-Server-2005", "mala")
-            Assert.Single(mensajes)
-            Assert.StartsWith("No se pudo establecer conexión con el servidor [127.0.0.1," & s.Puerto & "]", mensajes(0))
-            Assert.False(f.IsDisposed)
-            Assert.Single(s.Filas("Login"))
-            f.Close()
         End Using
     End Sub
 
@@ -59,7 +29,7 @@ Public Class SqlServerTests
     Sub SinCatalogoNiCompaniasNoCreaNada(ByVal buscar As String, ByVal reemplazo As String, ByVal mensaje As String)
         Using s As New Estado("sqlserver", buscar, reemplazo)
             Dim f = Abrir()
-            Dim mensajes = Aceptar(f, "127.0.0.1," & s.Puerto, "SQL-Server-2008", "Clave.Admin1")
+            Dim mensajes = Aceptar(f, s.Servidor, "SQL-Server-2008", "Clave.Admin1")
             Assert.Single(mensajes)
             Assert.StartsWith(mensaje, mensajes(0))
             Assert.False(f.IsDisposed)

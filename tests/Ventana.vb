@@ -1,3 +1,5 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ' Drives frmSession as a user does: opens it, fills it, presses its buttons, and reads and closes
 ' the message boxes that it shows.
 Module Ventana
@@ -32,6 +34,8 @@ Module Ventana
 End Module
 
 Module Sesion
+    Public Const Fin As String = "Instalación de Usuario Addon Finalizada"
+
     ' Fills the window as a user does and presses Aceptar; returns the messages shown.
     Function Aceptar(ByVal f As Form, ByVal servidor As String, ByVal tipo As String, ByVal clave As String) As List(Of String)
         Control(Of TextBox)(f, "txtserver").Text = servidor
