@@ -94,6 +94,7 @@ SQLRETURN SQL_API SQLDriverConnect(SQLHDBC h, SQLHWND w, SQLCHAR *entrada, SQLSM
     char *respuesta = linea(dbc);
     SQLRETURN r = strncmp(respuesta, "ERROR ", 6) ? SQL_SUCCESS : fallo(dbc->error, respuesta + 6);
     free(respuesta);
+    if (r != SQL_SUCCESS) fclose(dbc->entrada);
     if (salida) snprintf((char *)salida, max, "%s", cadena);
     if (largo) *largo = strlen(cadena);
     return r;

@@ -1,25 +1,15 @@
 Public Class SqlServerTests
-    ReadOnly Usuarios() As String = {"master|SapLlUser|db_datareader", "SBO-COMMON|SapLlUser|db_owner", "EMPRESA_UNO|SapLlUser|db_owner"}
-
-    <Fact>
-    Sub CreaElLoginEn2012()
+    ' Job 3 (2005 to 2016) gives the login the sysadmin server role; job 4 (2000) gives it none.
+    <Theory>
+    <InlineData("SQL-Server-2012", "sysadmin")>
+    <InlineData("SQL-Server-2000", "")>
+    Sub CreaElLoginYSusUsuarios(ByVal tipo As String, ByVal rol As String)
         Using s As New Estado("sqlserver")
             Dim f = Abrir()
-            Assert.Equal({Fin}, Aceptar(f, s.Servidor, "SQL-Server-2012", "Clave.Admin1"))
+            Assert.Equal({Fin}, Aceptar(f, s.Servidor, tipo, "Clave.Admin1"))
             Assert.True(f.IsDisposed)
-            Assert.Equal({"sa|Clave.Admin1|sysadmin", "SapLlUser|<SQL_ADDON_USER_PASSWORD>|sysadmin"}, s.Filas("Login"))
-            Assert.Equal(Usuarios, s.Filas("Usuario"))
-        End Using
-    End Sub
-
-    <Fact>
-    Sub CreaElLoginEn2000SinRolDeServidor()
-        Using s As New Estado("sqlserver")
-            Dim f = Abrir()
-            Assert.Equal({Fin}, Aceptar(f, s.Servidor, "SQL-Server-2000", "Clave.Admin1"))
-            Assert.True(f.IsDisposed)
-            Assert.Equal({"sa|Clave.Admin1|sysadmin", "SapLlUser|<SQL_ADDON_USER_PASSWORD>|"}, s.Filas("Login"))
-            Assert.Equal(Usuarios, s.Filas("Usuario"))
+            Assert.Equal({"sa|Clave.Admin1|sysadmin", "SapLlUser|<SQL_ADDON_USER_PASSWORD>|" & rol}, s.Filas("Login"))
+            Assert.Equal({"master|SapLlUser|db_datareader", "SBO-COMMON|SapLlUser|db_owner", "EMPRESA_UNO|SapLlUser|db_owner"}, s.Filas("Usuario"))
         End Using
     End Sub
 

@@ -3,6 +3,8 @@
 ' Drives frmSession as a user does: opens it, fills it, presses its buttons, and reads and closes
 ' the message boxes that it shows.
 Module Ventana
+    Public Const Fin As String = "Instalación de Usuario Addon Finalizada"
+
     Function Abrir() As frmSession
         Dim f As New frmSession
         f.Show()
@@ -31,10 +33,6 @@ Module Ventana
         reloj.Dispose()
         Return mensajes
     End Function
-End Module
-
-Module Sesion
-    Public Const Fin As String = "Instalación de Usuario Addon Finalizada"
 
     ' Fills the window as a user does and presses Aceptar; returns the messages shown.
     Function Aceptar(ByVal f As Form, ByVal servidor As String, ByVal tipo As String, ByVal clave As String) As List(Of String)
