@@ -26,9 +26,10 @@ Class SesionSql
                         datos(i) = ((b << 4) Or (b >> 4)) And &HFF
                     Next
                     base = Campo(datos, 68)
-                    Dim login = Filas("Login", "Nombre", Campo(datos, 40))
+                    Dim nombre = Campo(datos, 40)
+                    Dim login = Filas("Login", "Nombre", nombre)
                     If login.Count = 0 OrElse login(0)("Clave") <> Campo(datos, 44) Then
-                        Fallo(New Falla(18456, "Login failed for user '" & Campo(datos, 40) & "'."))
+                        Fallo(New Falla(18456, "Login failed for user '" & nombre & "'."))
                     Else
                         w.Write(CByte(&HAD))
                         w.Write(CShort(26))
@@ -72,11 +73,11 @@ Class SesionSql
             If Filas("Login", "Nombre", G(1)).Count > 0 Then Throw New Falla(15025, "The server principal '" & G(1) & "' already exists.")
             Agregar("Login", G(1), G(2), "")
         ElseIf Es(s, "EXEC sys\.sp_addsrvrolemember @loginame = '(.*)', @rolename = N'(.*)'") Then
-            Sumar(Uno(New Falla(15007, "'" & G(1) & "' is not a valid login or you do not have permission."), "Login", "Nombre", G(1)), G(2))
+            Sumar(Login(G(1)), G(2))
         ElseIf Es(s, "USE \[(.*)\]") Then
             base = Uno(New Falla(911, "Database '" & G(1) & "' does not exist. Make sure that the name is entered correctly."), "Base", "Nombre", G(1))("Nombre")
         ElseIf Es(s, "EXEC sp_adduser '(.*)'") Then
-            Uno(New Falla(15007, "'" & G(1) & "' is not a valid login or you do not have permission."), "Login", "Nombre", G(1))
+            Login(G(1))
             If Filas("Usuario", "Base", base, "Nombre", G(1)).Count > 0 Then Throw New Falla(15023, "User, group, or role '" & G(1) & "' already exists in the current database.")
             Agregar("Usuario", base, G(1), "")
         ElseIf Es(s, "EXEC sp_addrolemember '(.*)','(.*)'") Then
@@ -85,6 +86,10 @@ Class SesionSql
             Throw New Falla(102, "Incorrect syntax near '" & s & "'.")
         End If
         Return -1
+    End Function
+
+    Function Login(ByVal nombre As String) As DataRow
+        Return Uno(New Falla(15007, "'" & nombre & "' is not a valid login or you do not have permission."), "Login", "Nombre", nombre)
     End Function
 
     Sub Sumar(ByVal fila As DataRow, ByVal rol As String)
