@@ -113,7 +113,7 @@ Public Class frmSession
 
                     ' Each company database is a schema of the same name, and the grants go to
                     ' that schema.
-                    sql = "GRANT CREATE ANY, ALTER, DROP, INDEX, SELECT, EXECUTE, INSERT, DELETE ,UPDATE ON SCHEMA " & dbname & " TO " & UsuarioHana & " WITH GRANT OPTION"
+                    sql = "GRANT CREATE ANY, ALTER, DROP, INDEX, SELECT, EXECUTE, INSERT, DELETE ,UPDATE ON SCHEMA " & ControlChars.Quote & dbname & ControlChars.Quote & " TO " & UsuarioHana & " WITH GRANT OPTION"
                     Comando_sql = New System.Data.Odbc.OdbcCommand(sql, Conn)
                     Comando_sql.CommandType = CommandType.Text
                     Comando_sql.ExecuteNonQuery()
@@ -185,11 +185,13 @@ Public Class frmSession
             If CInt(sqlcmd.ExecuteScalar()) = 0 Then
                 Me.Cursor = Cursors.Default
                 MessageBox.Show("No existe Catalogo B1 SBO-COMMON en Servidor [" & txtserver.Text.Trim & "]")
+                con.Close()
                 Exit Sub
             End If
         Catch ex As Exception
             Me.Cursor = Cursors.Default
             MessageBox.Show("No se pudo accesar Catálogo de B1 en Servidor [" & txtserver.Text.Trim & "]" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & ex.Message)
+            con.Close()
             Return
         End Try
 
@@ -202,12 +204,14 @@ Public Class frmSession
         Catch ex As Exception
             Me.Cursor = Cursors.Default
             MessageBox.Show("No se pudo Rescatar Listado de Compañías de B1 en Servidor [" & txtserver.Text.Trim & "]" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & ex.Message)
+            con.Close()
             Return
         End Try
         ' An empty company list stops here before any login is created.
         If dt.Rows.Count = 0 Then
             Me.Cursor = Cursors.Default
             MessageBox.Show("No se Existen Compañías B1 en Catálogo SBO-COMMON del Servidor [" & txtserver.Text.Trim & "]")
+            con.Close()
             Exit Sub
         End If
 
@@ -236,6 +240,7 @@ Public Class frmSession
         Catch ex As Exception
             Me.Cursor = Cursors.Default
             MessageBox.Show("No se pudo crear usuario de Addon en SQL Server en  Servidor " & txtserver.Text.Trim & Chr(13) & Chr(10) & Chr(13) & Chr(10) & ex.Message)
+            con.Close()
             Return
         End Try
 
@@ -334,10 +339,10 @@ Public Class frmSession
     Private Sub Crear_Usuario_2005(ByVal cmd As SqlClient.SqlCommand, ByVal dtt As DataTable, ByVal cnn As SqlConnection)
         Dim x As Integer
         Try
-            ' Creates the login with expiration and policy checks off and adds it to sysadmin in
-            ' one batch. If the login exists, error 15025 ends this block, so the master and
-            ' SBO-COMMON user steps below it are skipped too.
-            cmd.CommandText = "CREATE LOGIN " & Usuario & " WITH PASSWORD = '" & password & "',CHECK_EXPIRATION =  OFF,CHECK_POLICY = OFF;EXEC sys.sp_addsrvrolemember @loginame = '" & Usuario & "', @rolename = N'sysadmin'"
+            ' Creates the login with expiration and policy checks off and no server role. If the
+            ' login exists, error 15025 ends this block, so the master and SBO-COMMON user steps
+            ' below it are skipped too.
+            cmd.CommandText = "CREATE LOGIN " & Usuario & " WITH PASSWORD = '" & password & "',CHECK_EXPIRATION =  OFF,CHECK_POLICY = OFF"
             cmd.ExecuteNonQuery()
             cmd.CommandText = "USE [master] ;EXEC sp_adduser '" & Usuario & "'"
             cmd.ExecuteNonQuery()

@@ -45,11 +45,11 @@ Class SesionHana
         ElseIf Es(s, "ALTER USER (\w+) DISABLE PASSWORD LIFETIME") Then
             Usuario(G(1))("Caduca") = "false"
             Guardar()
-        ElseIf Es(s, "GRANT (.+) ON SCHEMA (\w+) TO (\w+)( WITH GRANT OPTION)?") Then
+        ElseIf Es(s, "GRANT (.+) ON SCHEMA ""([^""]+)"" TO (\w+)( WITH GRANT OPTION)?") Then
             Uno(New Falla(362, "invalid schema name: " & G(2)), "Esquema", "Nombre", G(2))
             Usuario(G(3))
             Dim fila = Filas("Permiso", "Esquema", G(2), "Usuario", G(3)).FirstOrDefault
-            If fila Is Nothing Then fila = Estado.Tables("Permiso").Rows.Add(G(2).ToUpper, G(3).ToUpper, "", "false")
+            If fila Is Nothing Then fila = Estado.Tables("Permiso").Rows.Add(G(2), G(3).ToUpper, "", "false")
             fila("Privilegios") = String.Join(",", fila("Privilegios").ToString.Split(","c).Concat(G(1).Split(","c)).Select(Function(p) p.Trim.ToUpper).Where(Function(p) p <> "").Distinct)
             If G(4) <> "" Then fila("ConOpcion") = "true"
             Guardar()

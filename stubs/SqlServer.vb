@@ -72,8 +72,6 @@ Class SesionSql
         ElseIf Es(s, "CREATE LOGIN (\w+) WITH PASSWORD = '(.*)',\s*CHECK_EXPIRATION =\s+OFF,\s*CHECK_POLICY = OFF") OrElse Es(s, "exec sp_addlogin '(.*)','(.*)'") Then
             If Filas("Login", "Nombre", G(1)).Count > 0 Then Throw New Falla(15025, "The server principal '" & G(1) & "' already exists.")
             Agregar("Login", G(1), G(2), "")
-        ElseIf Es(s, "EXEC sys\.sp_addsrvrolemember @loginame = '(.*)', @rolename = N'(.*)'") Then
-            Sumar(Login(G(1)), G(2))
         ElseIf Es(s, "USE \[(.*)\]") Then
             base = Uno(New Falla(911, "Database '" & G(1) & "' does not exist. Make sure that the name is entered correctly."), "Base", "Nombre", G(1))("Nombre")
         ElseIf Es(s, "EXEC sp_adduser '(.*)'") Then

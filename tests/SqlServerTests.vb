@@ -1,14 +1,14 @@
 Public Class SqlServerTests
-    ' Job 3 (2005 to 2016) gives the login the sysadmin server role; job 4 (2000) gives it none.
+    ' Job 3 (2005 to 2016) and job 4 (2000): the login gets no server role, only its users.
     <Theory>
-    <InlineData("SQL-Server-2012", "sysadmin")>
-    <InlineData("SQL-Server-2000", "")>
-    Sub CreaElLoginYSusUsuarios(ByVal tipo As String, ByVal rol As String)
+    <InlineData("SQL-Server-2012")>
+    <InlineData("SQL-Server-2000")>
+    Sub CreaElLoginYSusUsuarios(ByVal tipo As String)
         Using s As New Estado("sqlserver")
             Dim f = Abrir()
             Assert.Equal({Fin}, Aceptar(f, s.Servidor, tipo, "Clave.Admin1"))
             Assert.True(f.IsDisposed)
-            Assert.Equal({"sa|Clave.Admin1|sysadmin", "SapLlUser|<SQL_ADDON_USER_PASSWORD>|" & rol}, s.Filas("Login"))
+            Assert.Equal({"sa|Clave.Admin1|sysadmin", "SapLlUser|<SQL_ADDON_USER_PASSWORD>|"}, s.Filas("Login"))
             Assert.Equal({"master|SapLlUser|db_datareader", "SBO-COMMON|SapLlUser|db_owner", "EMPRESA_UNO|SapLlUser|db_owner"}, s.Filas("Usuario"))
         End Using
     End Sub
