@@ -39,7 +39,7 @@ Public Class frmSession
         strConnection = strConnection + "UID=" + HdbUsr + ";"
         strConnection = strConnection + "PWD=" + HdbPwd + ";"
 
-        Conn = New OdbcConnection(strConnection.ToString())
+        Conn = New OdbcConnection(strConnection)
         Try
 
             Dim Comando_sql As System.Data.Odbc.OdbcCommand
@@ -150,7 +150,6 @@ Public Class frmSession
         Dim da As SqlClient.SqlDataAdapter
         Dim dt As DataTable
         Dim con As System.Data.SqlClient.SqlConnection
-        Dim xx As System.Windows.Forms.DialogResult
         Try
             ' Connects to master because the login checks and sysdatabases lookup run there.
             con = New SqlClient.SqlConnection("Data Source=" & txtserver.Text.Trim & ";Initial Catalog=master;User Id=" & txtlogin.Text.Trim & ";Password=" & txtpasswd.Text.Trim & " ")
