@@ -45,7 +45,7 @@ Public Class frmSession
             Dim Comando_sql As System.Data.Odbc.OdbcCommand
             Dim sql As String
             Dim doAdapter As System.Data.Odbc.OdbcDataAdapter
-            Dim Dt As System.Data.DataSet
+            Dim Ds As System.Data.DataSet
             Dim row As DataRow
 
             Conn.Open()
@@ -58,10 +58,10 @@ Public Class frmSession
                 sql = "SELECT * FROM " + ControlChars.Quote + "SYS" + ControlChars.Quote + "." + ControlChars.Quote + "USERS" + ControlChars.Quote + " WHERE " + ControlChars.Quote + "SYS" + ControlChars.Quote + "." + ControlChars.Quote + "USERS" + ControlChars.Quote + "." + ControlChars.Quote + "USER_NAME" + ControlChars.Quote + "='" + UsuarioHana + "'"
                 Comando_sql = New System.Data.Odbc.OdbcCommand(sql, Conn)
                 doAdapter = New System.Data.Odbc.OdbcDataAdapter(Comando_sql)
-                Dt = New DataSet
-                doAdapter.Fill(Dt, "Tabla")
+                Ds = New DataSet
+                doAdapter.Fill(Ds, "Tabla")
                 Comando_sql.ExecuteNonQuery()
-                If Dt.Tables(0).Rows.Count > 0 Then
+                If Ds.Tables(0).Rows.Count > 0 Then
                     ' The catch below dispatches on this exact message text, so "existe" must
                     ' match its Case; an existing user skips creation but still gets the
                     ' password-lifetime change and the grants.
@@ -101,12 +101,12 @@ Public Class frmSession
                 sql = "SELECT " + ControlChars.Quote + "SBOCOMMON" + ControlChars.Quote + "." + ControlChars.Quote + "SRGC" + ControlChars.Quote + "." + ControlChars.Quote + "dbName" + ControlChars.Quote + " AS " + ControlChars.Quote + "DB_NAME" + ControlChars.Quote + " FROM " + ControlChars.Quote + "SBOCOMMON" + ControlChars.Quote + "." + ControlChars.Quote + "SRGC" + ControlChars.Quote + ""
                 Comando_sql = New System.Data.Odbc.OdbcCommand(sql, Conn)
                 doAdapter = New System.Data.Odbc.OdbcDataAdapter(Comando_sql)
-                Dt = New DataSet
-                doAdapter.Fill(Dt, "Tabla")
+                Ds = New DataSet
+                doAdapter.Fill(Ds, "Tabla")
                 Comando_sql.ExecuteNonQuery()
                 ' All grants share one Try, so the first schema that fails stops the grants for
                 ' the remaining ones.
-                For Each row In Dt.Tables(0).Rows
+                For Each row In Ds.Tables(0).Rows
 
                     ' "DB_NAME" is the alias given in the query above.
                     dbname = row("DB_NAME").ToString.Trim
@@ -146,7 +146,7 @@ Public Class frmSession
     Private Sub Database_SQLServer()
         Me.Cursor = Cursors.WaitCursor
         Dim sqlcmd As New SqlClient.SqlCommand
-        Dim sqlcmd1 As String
+        Dim sqlCompanias As String
         Dim da As SqlClient.SqlDataAdapter
         Dim dt As DataTable
         Dim con As System.Data.SqlClient.SqlConnection
@@ -195,8 +195,8 @@ Public Class frmSession
         End Try
 
         ' Only companies whose dbuser is 'dbo' are included; others get no access.
-        sqlcmd1 = "Select * from [SBO-COMMON].[dbo].SRGC WHERE dbuser = 'dbo'"
-        da = New SqlClient.SqlDataAdapter(sqlcmd1, con)
+        sqlCompanias = "Select * from [SBO-COMMON].[dbo].SRGC WHERE dbuser = 'dbo'"
+        da = New SqlClient.SqlDataAdapter(sqlCompanias, con)
         dt = New DataTable
         Try
             da.Fill(dt)
