@@ -76,9 +76,9 @@ Public Class frmSession
             Catch ex As Exception
                 Select Case ex.Message
                     Case "existe"
-                        MessageBox.Show("Usuario Addon ya Existe. Presione OK para Continuar" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "Se Verificarán los Permisos del Usuario 'ADDONUSERCHILE'", "Usuario AddOn", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        MessageBox.Show("Usuario Addon ya Existe. Presione OK para Continuar" & ControlChars.CrLf & ControlChars.CrLf & "Se Verificarán los Permisos del Usuario 'ADDONUSERCHILE'", "Usuario AddOn", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Case Else
-                        MessageBox.Show("No hubo acceso a SYS.USERS para Verificar Usuario Addon" & Chr(13) & Chr(10) & ex.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show("No hubo acceso a SYS.USERS para Verificar Usuario Addon" & ControlChars.CrLf & ex.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         ' Exit Sub inside the outer Try still runs its Finally, which resets the
                         ' cursor and disposes the connection.
                         Exit Sub
@@ -119,7 +119,7 @@ Public Class frmSession
                     Comando_sql.ExecuteNonQuery()
                 Next
             Catch ex As Exception
-                MessageBox.Show("No se pudo accesar Catálogo de B1 en Servidor [" & txtserver.Text.Trim & "]" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & ex.Message)
+                MessageBox.Show("No se pudo accesar Catálogo de B1 en Servidor [" & txtserver.Text.Trim & "]" & ControlChars.CrLf & ControlChars.CrLf & ex.Message)
                 Exit Sub
             End Try
 
@@ -132,7 +132,7 @@ Public Class frmSession
             Me.Close()
 
         Catch ex As Exception
-            MessageBox.Show("No se pudo establecer conexión con el servidor [" & txtserver.Text & "]" & Chr(13) & Chr(10) & ex.ToString)
+            MessageBox.Show("No se pudo establecer conexión con el servidor [" & txtserver.Text & "]" & ControlChars.CrLf & ex.ToString)
             Exit Sub
         Finally
             Me.Cursor = Cursors.Default
@@ -156,7 +156,7 @@ Public Class frmSession
             con.Open()
         Catch ex As Exception
             Me.Cursor = Cursors.Default
-            MessageBox.Show("No se pudo establecer conexión con el servidor [" & txtserver.Text & "]" & Chr(13) & Chr(10) & ex.ToString)
+            MessageBox.Show("No se pudo establecer conexión con el servidor [" & txtserver.Text & "]" & ControlChars.CrLf & ex.ToString)
             Return
         End Try
         sqlcmd.Connection = con
@@ -173,7 +173,7 @@ Public Class frmSession
             Me.Cursor = Cursors.Default
             Select Case ex.Message
                 Case "existe"
-                    MessageBox.Show("Usuario Addon ya Existe. Presione OK para Continuar" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "Se Verificarán los Permisos del Usuario 'SapLlUser'", "Usuario AddOn", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    MessageBox.Show("Usuario Addon ya Existe. Presione OK para Continuar" & ControlChars.CrLf & ControlChars.CrLf & "Se Verificarán los Permisos del Usuario 'SapLlUser'", "Usuario AddOn", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Case Else
                     MessageBox.Show("No hubo acceso a syslogins para Verificar Usuario Addon", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Select
@@ -189,7 +189,7 @@ Public Class frmSession
             End If
         Catch ex As Exception
             Me.Cursor = Cursors.Default
-            MessageBox.Show("No se pudo accesar Catálogo de B1 en Servidor [" & txtserver.Text.Trim & "]" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & ex.Message)
+            MessageBox.Show("No se pudo accesar Catálogo de B1 en Servidor [" & txtserver.Text.Trim & "]" & ControlChars.CrLf & ControlChars.CrLf & ex.Message)
             con.Close()
             Return
         End Try
@@ -202,7 +202,7 @@ Public Class frmSession
             da.Fill(dt)
         Catch ex As Exception
             Me.Cursor = Cursors.Default
-            MessageBox.Show("No se pudo Rescatar Listado de Compañías de B1 en Servidor [" & txtserver.Text.Trim & "]" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & ex.Message)
+            MessageBox.Show("No se pudo Rescatar Listado de Compañías de B1 en Servidor [" & txtserver.Text.Trim & "]" & ControlChars.CrLf & ControlChars.CrLf & ex.Message)
             con.Close()
             Return
         End Try
@@ -230,15 +230,15 @@ Public Class frmSession
             Select Case ex.Number
                 ' 15025 means the server login already exists.
                 Case 15025
-                    MessageBox.Show("Usuario Addon ya existe. Utilice Administrador Corporativo" & Chr(13) & Chr(10) & "para asignar los siguientes permisos : " & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "[master]=db_datareader" & Chr(13) & Chr(10) & "[SBO-COMMON]=db_datareader" & Chr(13) & Chr(10) & "[SBO-DATA'S]=db_owner (todas)", "Permisos a Asignar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    MessageBox.Show("Usuario Addon ya existe. Utilice Administrador Corporativo" & ControlChars.CrLf & "para asignar los siguientes permisos : " & ControlChars.CrLf & ControlChars.CrLf & "[master]=db_datareader" & ControlChars.CrLf & "[SBO-COMMON]=db_datareader" & ControlChars.CrLf & "[SBO-DATA'S]=db_owner (todas)", "Permisos a Asignar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
                 Case Else
-                    MessageBox.Show("No se pudo crear usuario de Addon en SQL Server en  Servidor [" & txtserver.Text.Trim & "]" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & ex.Message & Chr(13) & Chr(10) & "Error : " & ex.Number)
+                    MessageBox.Show("No se pudo crear usuario de Addon en SQL Server en  Servidor [" & txtserver.Text.Trim & "]" & ControlChars.CrLf & ControlChars.CrLf & ex.Message & ControlChars.CrLf & "Error : " & ex.Number)
             End Select
 
         Catch ex As Exception
             Me.Cursor = Cursors.Default
-            MessageBox.Show("No se pudo crear usuario de Addon en SQL Server en  Servidor " & txtserver.Text.Trim & Chr(13) & Chr(10) & Chr(13) & Chr(10) & ex.Message)
+            MessageBox.Show("No se pudo crear usuario de Addon en SQL Server en  Servidor " & txtserver.Text.Trim & ControlChars.CrLf & ControlChars.CrLf & ex.Message)
             con.Close()
             Return
         End Try
@@ -282,7 +282,7 @@ Public Class frmSession
             cmd.ExecuteNonQuery()
             Return True
         Catch ex As Exception
-            MessageBox.Show("Usuario no puede ser Eliminado. Utilice Administrador Corporativo" & Chr(13) & Chr(10) & "para asignar los siguientes permisos : " & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "[master]=db_datareader" & Chr(13) & Chr(10) & "[SBO-COMMON]=db_datareader" & Chr(13) & Chr(10) & "[SBO-DATA'S]=db_owner (todas)", "Permisos a Asignar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show("Usuario no puede ser Eliminado. Utilice Administrador Corporativo" & ControlChars.CrLf & "para asignar los siguientes permisos : " & ControlChars.CrLf & ControlChars.CrLf & "[master]=db_datareader" & ControlChars.CrLf & "[SBO-COMMON]=db_datareader" & ControlChars.CrLf & "[SBO-DATA'S]=db_owner (todas)", "Permisos a Asignar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return False
         End Try
 
@@ -310,7 +310,7 @@ Public Class frmSession
             Select Case ex.Number
                 Case 15025
                 Case Else
-                    MessageBox.Show("Error al Tratar de crear Acceso a master o SBO-COMMON." & Chr(13) & Chr(10) & "(" & ex.Number & ") " & ex.Message)
+                    MessageBox.Show("Error al Tratar de crear Acceso a master o SBO-COMMON." & ControlChars.CrLf & "(" & ex.Number & ") " & ex.Message)
             End Select
 
         Catch ex As Exception
@@ -355,7 +355,7 @@ Public Class frmSession
             Select Case ex.Number
                 Case 15025
                 Case Else
-                    MessageBox.Show("Error al Tratar de crear Acceso a master o SBO-COMMON." & Chr(13) & Chr(10) & "(" & ex.Number & ") " & ex.Message)
+                    MessageBox.Show("Error al Tratar de crear Acceso a master o SBO-COMMON." & ControlChars.CrLf & "(" & ex.Number & ") " & ex.Message)
             End Select
 
         Catch ex As Exception
